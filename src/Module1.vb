@@ -33,7 +33,9 @@ Module Module1
         Dim orders() As String
         While (True)
             Try
-                orders = Console.ReadLine().Split(" ")
+                Dim line As String = Console.ReadLine()
+                If line Is Nothing Then End
+                orders = line.Split(" ")
                 Select Case orders(0).ToUpper()
                     Case "START"
                         Dim timetook As Integer
@@ -61,10 +63,10 @@ Module Module1
                         ' Stones are laid over the current board without clearing it; only START
                         ' and RESTART clear it. The third field is stored as given. Lines are read
                         ' until one whose first field is DONE.
-                        Do
+                        Do While itemp(0).ToUpper() <> "DONE"
                             board(itemp(0) + 1, itemp(1) + 1) = itemp(2)
                             itemp = Console.ReadLine().Split(",")
-                        Loop While itemp(0).ToUpper() <> "DONE"
+                        Loop
                         AIcalc()
                     Case "INFO"
                         If orders(1) = "time_left" Then
@@ -104,7 +106,7 @@ Module Module1
                             turn = 2
                         End If
                         order = Console.ReadLine()
-                        Do
+                        Do While order.ToUpper() <> "DONE"
                             If order.Contains("[") Then
                                 ' Takes the text between the first "[" and the first "]", so
                                 ' "[3,4]" gives cell (4,5). Lines without "[" are skipped and do
@@ -115,7 +117,7 @@ Module Module1
                                 turn = -turn + 3
                             End If
                             order = Console.ReadLine()
-                        Loop While order.ToUpper() <> "DONE"
+                        Loop
                         AIcalc()
                     Case "ABOUT"
                         Console.Out.WriteLine("name=""Ignitor"", version=""2016 1.0"", author=""Sample Author"", country=""Korea""")
@@ -1258,7 +1260,7 @@ Module Module1
                             End If
                         End If
                     ElseIf epoint(i) < epoint2(i) And epoint(i + 4) < epoint2(i + 4) Then
-                        If point(i) + point(i + 4) >= 2 Then
+                        If epoint2(i + 4) + epoint2(i) - Math.Max(epoint2(i) - epoint(i), epoint2(i + 4) - epoint(i + 4)) >= 3 Then
                             scoreboard(enemy, mx, my) += 1200
                         ElseIf epoint(i) = 0 And epoint(i + 4) = 0 Then
                             If epoint2(i) = 3 And epoint2(i + 4) = 3 Then
@@ -1632,7 +1634,7 @@ Module Module1
                             End If
                         End If
                     ElseIf epoint(i) < epoint2(i) And epoint(i + 4) < epoint2(i + 4) Then
-                        If point(i) + point(i + 4) >= 2 Then
+                        If epoint2(i + 4) + epoint2(i) - Math.Max(epoint2(i) - epoint(i), epoint2(i + 4) - epoint(i + 4)) >= 3 Then
                             scoreboard(enemy, mx, my) += 1200
                         ElseIf epoint(i) = 0 And epoint(i + 4) = 0 Then
                             If epoint2(i) = 3 And epoint2(i + 4) = 3 Then

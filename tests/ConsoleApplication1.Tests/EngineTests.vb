@@ -7,7 +7,6 @@ Public Class EngineTests
         Dim info As New ProcessStartInfo("dotnet", """" & IO.Path.Combine(AppContext.BaseDirectory, "ConsoleApplication1.dll") & """") With {
             .RedirectStandardInput = True, .RedirectStandardOutput = True, .UseShellExecute = False}
         Using engine As Process = Process.Start(info)
-            ' A closed input without END makes the engine loop on errors, so END always comes last.
             engine.StandardInput.Write(String.Join(vbLf, lines) & vbLf & "END" & vbLf)
             engine.StandardInput.Close()
             Dim output As String = engine.StandardOutput.ReadToEnd()
@@ -54,6 +53,15 @@ Public Class EngineTests
     Public Sub BoardCompletesItsOwnFourAndBlocksTheOther()
         Assert.Equal({"OK", "9,5"}, Run("START 20", "INFO time_left 500", "BOARD", "5,5,1", "6,5,1", "7,5,1", "8,5,1", "4,5,2", "3,9,2", "12,12,2", "DONE"))
         Assert.Equal({"OK", "9,5"}, Run("START 20", "INFO time_left 500", "BOARD", "5,5,2", "6,5,2", "7,5,2", "8,5,2", "4,5,1", "3,9,1", "12,12,1", "DONE"))
+    End Sub
+
+    <Fact>
+    Public Sub BoardAndSboardWithNoStonesStillAnswerAMove()
+        Dim answers = Run("START 20", "INFO time_left 500", "BOARD", "DONE", "SBOARD", "0", "DONE", "ABOUT")
+        Assert.Equal(4, answers.Length)
+        Assert.Matches("^\d+,\d+$", answers(1))
+        Assert.Matches("^\d+,\d+$", answers(2))
+        Assert.StartsWith("name=", answers(3))
     End Sub
 
     <Fact>
