@@ -227,7 +227,6 @@ Module Module1
     End Sub
     Sub AIOrig()
         Dim scoreboard(2, boardsize, boardsize) As Integer
-        Dim score(,) As Integer = New Integer(boardsize, boardsize) {}
         Dim rand As New Random()
         Dim turn As Integer = 2
         Dim enemy As Integer = 1
@@ -981,8 +980,6 @@ Module Module1
     ''' </summary>
     Function AIpolicyfunc(ByVal myturn As Boolean)
         Dim scoreboard(2, boardsize, boardsize) As Integer
-        Dim score(,) As Integer = New Integer(boardsize, boardsize) {}
-        Dim rand As New Random()
         Dim turn, enemy As Integer
         Dim alived As Boolean = False
         Dim ealived As Boolean = False
@@ -1375,8 +1372,6 @@ Module Module1
     ''' </summary>
     Function AIvaluefunc(ByVal myturn As Integer)
         Dim scoreboard(2, boardsize, boardsize) As Integer
-        Dim score(,) As Integer = New Integer(boardsize, boardsize) {}
-        Dim rand As New Random()
         Dim turn, enemy As Integer
         Dim alived As Boolean = False
         Dim ealived As Boolean = False
