@@ -544,21 +544,21 @@ Module Module1
                 End If
             Next
         Next
-        Dim sayi As Integer
-        For sayi = 1 To 225
-            If max_list(sayi) = 0 Then
-                sayi = sayi - 1
+        Dim tiecount As Integer
+        For tiecount = 1 To 225
+            If max_list(tiecount) = 0 Then
+                tiecount = tiecount - 1
                 Exit For
             End If
         Next
         Dim FX, FY As Integer
-        If sayi = 1 Then
+        If tiecount = 1 Then
             FX = max_list(1)
             FY = max_list2(1)
-        ElseIf sayi > 1 Then
-            Dim fayi As Integer = rand.Next(sayi - 1) + 1
-            FX = max_list(fayi)
-            FY = max_list2(fayi)
+        ElseIf tiecount > 1 Then
+            Dim pick As Integer = rand.Next(tiecount - 1) + 1
+            FX = max_list(pick)
+            FY = max_list2(pick)
         End If
         outputx = FX
         outputy = FY
